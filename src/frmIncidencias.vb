@@ -209,10 +209,10 @@ Public Class frmIncidencias
 
         objRS = Nothing
         MsgBox("Incidencia cerrada")
-        ' Removing a bound row deletes its DataRow, so carga.Update below sends a DELETE to
-        ' INCIDENCIAS. The "cerrada" state and closing date written above reach only the HISTORICO
-        ' copy.
-        DataGridView1.Rows.Remove(DataGridView1.CurrentRow)
+        ' Deleting the bound row's DataRowView deletes its DataRow (Mono's Rows.Remove drops only the
+        ' grid row), so carga.Update below sends a DELETE to INCIDENCIAS. The "cerrada" state and
+        ' closing date written above reach only the HISTORICO copy.
+        CType(DataGridView1.CurrentRow.DataBoundItem, DataRowView).Delete()
         carga.Update(DS.Tables("INCIDENCIAS"))
         CargarGrid(True)
     End Sub
@@ -226,9 +226,11 @@ Public Class frmIncidencias
     End Sub
 
     Public Sub BtnGuardarCambios_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGuardarCambios.Click
-        ' Validate commits the cell being edited to its DataRow; without it the last edit is not
-        ' sent by Update. Only INCIDENCIAS is saved, so this needs the open view loaded.
+        ' Validate commits the cell being edited, and EndCurrentEdit ends the row's edit (Mono's
+        ' Validate does neither); without them the last edit is not sent by Update. Only
+        ' INCIDENCIAS is saved, so this needs the open view loaded.
         Me.Validate()
+        Me.BindingContext(DataGridView1.DataSource).EndCurrentEdit()
         carga.Update(DS.Tables("INCIDENCIAS"))
         DS.AcceptChanges()
         BtnGuardarCambios.Enabled = False
@@ -455,9 +457,9 @@ Public Class frmIncidencias
                 .InputCoordSystem = objCS
                 .InputLegend = mapDocLeg
 
-                ' FileName keeps any extension the user typed, so "zona.kml" is written as
-                ' "zona.kml.kml".
-                .OutputDataTarget = SaveFileDialog1.FileName + escl
+                ' The extension is added only where the user did not type it: "zona" and
+                ' "zona.kml" are both written as "zona.kml".
+                .OutputDataTarget = If(SaveFileDialog1.FileName.EndsWith(escl, StringComparison.OrdinalIgnoreCase), SaveFileDialog1.FileName, SaveFileDialog1.FileName + escl)
             End With
 
             ' Only the export itself is guarded; a failure while building pipes or legends raises

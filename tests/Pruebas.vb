@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports System.Xml.Linq
 Imports GeoMediaCommand
 Imports Intergraph.GeoMedia
 

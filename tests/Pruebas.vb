@@ -28,12 +28,11 @@ Public Class Pruebas
 
     ' Adds rows (ID, ESTADO, MOTIVO, FECHAINICIO, FECHACIERRE, RADIO, DESCRIPCION, NINTERNO) to a table.
     Private Sub Sembrar(tabla As String, ParamArray filas As Object()())
-        Dim ds As New DataSet
-        ds.ReadXml(Base, XmlReadMode.ReadSchema)
+        Dim destino = Leer(tabla)
         For Each fila In filas
-            ds.Tables(tabla).Rows.Add(fila)
+            destino.Rows.Add(fila)
         Next
-        ds.WriteXml(Base, XmlWriteMode.WriteSchema)
+        destino.DataSet.WriteXml(Base, XmlWriteMode.WriteSchema)
     End Sub
 
     Private Function Leer(tabla As String) As DataTable

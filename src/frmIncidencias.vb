@@ -167,6 +167,8 @@ Public Class frmIncidencias
         Me.DataGridView1.Columns("NINTERNO").DefaultCellStyle.BackColor = Color.LightGray
         cnn = Nothing
         BtnCerrarInc.Enabled = False
+        ' Only INCIDENCIAS is saved, and it is not loaded here.
+        BtnGuardarCambios.Enabled = False
     End Sub
 
 
@@ -179,8 +181,8 @@ Public Class frmIncidencias
 
     Sub BtnCerrarInc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCerrarInc.Click
         ' Both cells are set before the copy so the HISTORICO row carries the closed state and the
-        ' current time as FECHACIERRE. This needs a current row; with an empty grid CurrentRow is
-        ' Nothing.
+        ' current time as FECHACIERRE. With an empty grid there is no current row to close.
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
         DataGridView1.CurrentRow.Cells(1).Value = "cerrada"
         DataGridView1.CurrentRow.Cells(4).Value = DateTime.Now
         ' Connections(2) is taken as the connection holding HISTORICO; the KML export reads
@@ -203,7 +205,11 @@ Public Class frmIncidencias
             objRS.GFields("RADIO").Value = DataGridView1.CurrentRow.Cells(5).Value
             objRS.GFields("DESCRIPCION").Value = DataGridView1.CurrentRow.Cells(6).Value
             objRS.GFields("NINTERNO").Value = DataGridView1.CurrentRow.Cells(7).Value
-        Else : MsgBox("Error actualizando datos")
+        Else
+            ' Without the HISTORICO copy the incident stays open, and the row gets its values back.
+            MsgBox("Error actualizando datos")
+            Me.BindingContext(DataGridView1.DataSource).CancelCurrentEdit()
+            Exit Sub
         End If
         objRS.Update()
 
@@ -239,14 +245,19 @@ Public Class frmIncidencias
     End Sub
 
     Private Sub TextBoxMotivo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxMotivo.TextChanged
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
         DataGridView1.CurrentRow.Cells(2).Value = TextBoxMotivo.Text
-        BtnGuardarCambios.Enabled = True
+        ' Only INCIDENCIAS is saved, so saving is enabled only while it is loaded.
+        If DS.Tables.Contains("INCIDENCIAS") Then
+            BtnGuardarCambios.Enabled = True
+        End If
     End Sub
 
     Private Sub TextBoxDesc_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxDesc.TextChanged
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
         DataGridView1.CurrentRow.Cells(6).Value = TextBoxDesc.Text
-        ' Only open incidents enable saving after a description edit.
-        If DataGridView1.CurrentRow.Cells(1).Value = "abierta" Then
+        ' Only open incidents enable saving after a description edit; an empty ESTADO is not open.
+        If DataGridView1.CurrentRow.Cells(1).Value & "" = "abierta" Then
             BtnGuardarCambios.Enabled = True
         End If
 
@@ -254,10 +265,13 @@ Public Class frmIncidencias
 
     Private Sub DataGridView1_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
 
-        TextBoxMotivo.Text = DataGridView1.CurrentRow.Cells(2).Value
+        ' A double-click on a header of an empty grid leaves no current row. A field left empty
+        ' (Null) shows as an empty box.
+        If DataGridView1.CurrentRow Is Nothing Then Exit Sub
+        TextBoxMotivo.Text = DataGridView1.CurrentRow.Cells(2).Value & ""
         TextBoxID.Text = DataGridView1.CurrentRow.Cells(0).Value
-        TextBoxFecha.Text = DataGridView1.CurrentRow.Cells(3).Value
-        TextBoxDesc.Text = DataGridView1.CurrentRow.Cells(6).Value
+        TextBoxFecha.Text = DataGridView1.CurrentRow.Cells(3).Value & ""
+        TextBoxDesc.Text = DataGridView1.CurrentRow.Cells(6).Value & ""
         ' Filling the text boxes above raises their TextChanged handlers, which enable saving.
         ' This line must stay last so a plain double-click leaves nothing to save.
         BtnGuardarCambios.Enabled = False

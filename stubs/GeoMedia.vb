@@ -99,9 +99,10 @@ Namespace Intergraph.GeoMedia.PCmdMgr
 End Namespace
 
 Namespace Intergraph.GeoMedia.PClient
-    ' Location is the warehouse file, an Access path, that the host opened.
+    ' Location is the warehouse file, an Access path, that the host opened, read-only where it says so.
     Public Class Connection
         Public Property Location As String
+        Public Property SoloLectura As Boolean
 
         Public Sub CreateOriginatingPipe(ByRef tuberia As Object)
             tuberia = New OriginatingPipe With {.Conexion = Me}
@@ -122,7 +123,7 @@ Namespace Intergraph.GeoMedia.PPipe
         ' The rows of Table, read now; the recordset writes them back to the warehouse.
         Public ReadOnly Property OutputRecordset As GDO.GRecordset
             Get
-                Return New GDO.GRecordset With {.Tabla = Leer(Conexion.Location).Tables(Table), .Archivo = Conexion.Location}
+                Return New GDO.GRecordset With {.Tabla = Leer(Conexion.Location).Tables(Table), .Archivo = If(Conexion.SoloLectura, Nothing, Conexion.Location)}
             End Get
         End Property
     End Class

@@ -117,12 +117,17 @@ Public Class Pruebas
     End Sub
 
     <Fact>
-    Public Sub Cerradas_ListaHISTORICOSoloLecturaYNoPermiteCerrar()
+    Public Sub Cerradas_ListaHISTORICOSoloLecturaYNoPermiteCerrarNiGuardar()
+        Sembrar("INCIDENCIAS", {Nothing, "abierta", "Farola rota", Date.Now, DBNull.Value, 5.0, "Sin luz", 21.0})
         Sembrar("HISTORICO", {7, "cerrada", "Bache", Date.Now.AddDays(-3), Date.Now, 10.0, "Tapado", 11.0})
-        Abrir().RadioBtnCerradas.Checked = True
+        Abrir().TextBoxMotivo.Text = "Farola fundida"
+        frm.RadioBtnCerradas.Checked = True
         Assert.Equal("Bache", frm.DataGridView1.Rows.Cast(Of DataGridViewRow).Single().Cells("MOTIVO").Value)
         Assert.True(frm.DataGridView1.Columns.Cast(Of DataGridViewColumn).All(Function(c) c.ReadOnly))
         Assert.False(frm.BtnCerrarInc.Enabled)
+        Assert.False(frm.BtnGuardarCambios.Enabled)
+        frm.TextBoxMotivo.Text = "Bache tapado"
+        Assert.False(frm.BtnGuardarCambios.Enabled)
     End Sub
 
     <Fact>
@@ -159,8 +164,9 @@ Public Class Pruebas
     End Sub
 
     <Fact>
-    Public Sub Editar_DobleClicRellenaYGuardarEscribeINCIDENCIAS()
-        Sembrar("INCIDENCIAS", {Nothing, "abierta", "Farola rota", Date.Now, DBNull.Value, 5.0, "Sin luz", 21.0})
+    Public Sub Editar_DobleClicRellenaTambienConCamposVaciosYGuardarEscribeINCIDENCIAS()
+        Sembrar("INCIDENCIAS", {Nothing, "abierta", "Farola rota", Date.Now, DBNull.Value, 5.0, "Sin luz", 21.0},
+                               {Nothing, "abierta", DBNull.Value, Date.Now, DBNull.Value, 5.0, DBNull.Value, 22.0})
         Lanzar(Abrir().DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 0))
         Assert.Equal({"1", "Farola rota", "Sin luz"}, {frm.TextBoxID.Text, frm.TextBoxMotivo.Text, frm.TextBoxDesc.Text})
         Assert.False(frm.BtnGuardarCambios.Enabled)
@@ -168,12 +174,21 @@ Public Class Pruebas
         Assert.True(frm.BtnGuardarCambios.Enabled)
         Assert.Equal({"incidencia guardada"}, Dialogos(Sub() frm.BtnGuardarCambios.PerformClick()))
         Assert.Equal("Farola fundida", Leer("INCIDENCIAS").Rows(0)("MOTIVO"))
+        frm.DataGridView1.CurrentCell = frm.DataGridView1.Rows(1).Cells(2)
+        Lanzar(frm.DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 1))
+        Assert.Equal({"2", "", ""}, {frm.TextBoxID.Text, frm.TextBoxMotivo.Text, frm.TextBoxDesc.Text})
     End Sub
 
     <Fact>
-    Public Sub Cerrar_PasaLaFilaAHISTORICOCerradaYLaQuitaDeINCIDENCIAS()
+    Public Sub Cerrar_PasaLaFilaAHISTORICOCerradaYLaQuitaDeINCIDENCIAS_SinCopiaLaDejaAbierta()
         Sembrar("INCIDENCIAS", {Nothing, "abierta", "Farola rota", Date.Now.AddDays(-1), DBNull.Value, 5.0, "Sin luz", 21.0})
         Abrir()
+        Dim historico = CType(gobjGeoApp, GeoMedia.Application).Document.Connections(2)
+        historico.SoloLectura = True
+        Assert.Equal({"Error actualizando datos"}, Dialogos(Sub() frm.BtnCerrarInc.PerformClick()))
+        Assert.Equal(1, Leer("INCIDENCIAS").Rows.Count)
+        Assert.Equal("abierta", frm.DataGridView1.Rows(0).Cells("ESTADO").Value)
+        historico.SoloLectura = False
         Assert.Equal({"Incidencia cerrada"}, Dialogos(Sub() frm.BtnCerrarInc.PerformClick()))
         Assert.Equal(0, Leer("INCIDENCIAS").Rows.Count)
         Dim fila = Leer("HISTORICO").Rows.Cast(Of DataRow).Single()

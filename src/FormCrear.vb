@@ -3,7 +3,8 @@ Imports Intergraph.GeoMedia
 
 
 ''' <summary>
-''' Creates an open incident for the feature selected on the map, whose NINTERNO Load left in o.
+''' Creates an open incident for the feature selected on the map, whose NINTERNO Load left in
+''' NInternoSeleccionado.
 ''' </summary>
 Public Class FormCrear
 
@@ -24,7 +25,7 @@ Public Class FormCrear
         objRS.GFields("FECHAINICIO").Value = DateTime.Now
         objRS.GFields("RADIO").Value = NumericUpDownRadio.Value
         objRS.GFields("DESCRIPCION").Value = TextBoxDesc.Text
-        objRS.GFields("NINTERNO").Value = o
+        objRS.GFields("NINTERNO").Value = NInternoSeleccionado
         objRS.Update()
         objRS = Nothing
         Me.Close()

@@ -3,7 +3,7 @@ Imports Intergraph.GeoMedia.GDO
 
 Module compartir
 
-    Public o As Double
+    Public NInternoSeleccionado As Double
     ''' <summary>
     ''' Shared across the add-in; any module may read or replace these.
     ''' </summary>

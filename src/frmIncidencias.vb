@@ -48,7 +48,7 @@ Public Class frmIncidencias
         If GMMapView1.MapViewSelectedObjects.Count = 1 Then
             Selected = GMMapView1.MapViewSelectedObjects.Item(1)
             objCrearRS = Selected.Recordset
-            o = objCrearRS.GFields("NINTERNO").Value
+            NInternoSeleccionado = objCrearRS.GFields("NINTERNO").Value
         End If
 
         ' Checking the radio raises RadioBtnAbiertas_CheckedChanged when its value changes, which

@@ -100,7 +100,7 @@ Public Class Pruebas
     <Fact>
     Public Sub Carga_ConUnaEntidadSeleccionadaHabilitaCrearYLeeSuNinterno_SinNingunaNo()
         Assert.True(Abrir("22").BtnCrearInc.Enabled)
-        Assert.Equal(22.0, compartir.o)
+        Assert.Equal(22.0, compartir.NInternoSeleccionado)
         frm.Dispose()
         Assert.False(Abrir().BtnCrearInc.Enabled)
     End Sub

@@ -64,7 +64,6 @@ Public Class frmIncidencias
         ' The same database path appears in CargarCerradas and BtnXLS_Click; all three must change
         ' together.
         cnn = New OleDbConnection("PROVIDER = MICROSOFT.ACE.OLEDB.12.0;" & "DATA SOURCE = C:\GestorDeIncidencias\BBDD\Incidencias.mdb")
-        Dim FechaFiltro As Date = DTPickerFiltrar.Value.Date
         Dim objOleDBCommand As OleDbCommand
 
         objOleDBCommand = cnn.CreateCommand()
@@ -124,7 +123,6 @@ Public Class frmIncidencias
     Private Sub CargarCerradas(ByVal todos As Boolean)
         Dim cnn As OleDbConnection
         cnn = New OleDbConnection("PROVIDER = MICROSOFT.ACE.OLEDB.12.0;" & "DATA SOURCE = C:\GestorDeIncidencias\BBDD\Incidencias.mdb")
-        Dim FechaFiltro As Date = DTPickerFiltrar.Value.Date
         Dim objOleDBCommand As OleDbCommand
         objOleDBCommand = cnn.CreateCommand()
 
@@ -294,7 +292,6 @@ Public Class frmIncidencias
         Dim InputinputRs, InputConstRs, InputInputEjeRs, InputElemPuntRs As GDO.GRecordset
         Dim InputJoinEjeRs, InputJoinConstRs, InputJoinElemPuntRs As GDO.GRecordset
         Dim joinFields(1, 0) As String
-        Dim mkml As String
         Dim objCS As PCSS.CoordSystem
 
         If SaveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then

@@ -289,7 +289,7 @@ Public Class frmIncidencias
         Dim oConnInc As PClient.Connection = New PClient.Connection
         Dim oconnEje As PClient.Connection = New PClient.Connection
         Dim InputIncidencias, InputConst, InputEje, InputElemPunt As PPipe.OriginatingPipe
-        Dim InputinputRs, InputConstRs, InputInputEjeRs, InputElemPuntRs As GDO.GRecordset
+        Dim InputIncidenciasRs, InputConstRs, InputEjeRs, InputElemPuntRs As GDO.GRecordset
         Dim InputJoinEjeRs, InputJoinConstRs, InputJoinElemPuntRs As GDO.GRecordset
         Dim joinFields(1, 0) As String
         Dim objCS As PCSS.CoordSystem
@@ -303,7 +303,7 @@ Public Class frmIncidencias
                 .CreateOriginatingPipe(InputIncidencias)
                 InputIncidencias.Table = "INCIDENCIAS"
                 InputIncidencias.GeometryFieldName = "geometry"
-                InputinputRs = InputIncidencias.OutputRecordset
+                InputIncidenciasRs = InputIncidencias.OutputRecordset
                 InputIncidencias = Nothing
             End With
 
@@ -319,7 +319,7 @@ Public Class frmIncidencias
                 .CreateOriginatingPipe(InputEje)
                 InputEje.Table = "EJE"
                 InputEje.GeometryFieldName = "Geometry"
-                InputInputEjeRs = InputEje.OutputRecordset
+                InputEjeRs = InputEje.OutputRecordset
                 InputEje = Nothing
             End With
             With oconnEje
@@ -342,7 +342,7 @@ Public Class frmIncidencias
 
             With CONSTPipe
                 .JoinFieldNames = joinFields
-                .LeftRecordset = InputinputRs
+                .LeftRecordset = InputIncidenciasRs
                 .RightRecordset = InputConstRs
             End With
             ' An equijoin keeps only incidents whose NINTERNO matches a feature in that layer, so
@@ -352,15 +352,15 @@ Public Class frmIncidencias
 
             With EJEPipe
                 .JoinFieldNames = joinFields
-                .LeftRecordset = InputinputRs
-                .RightRecordset = InputInputEjeRs
+                .LeftRecordset = InputIncidenciasRs
+                .RightRecordset = InputEjeRs
             End With
             InputJoinEjeRs = EJEPipe.OutputRecordset
             EJEPipe = Nothing
 
             With ELEMPUNPipe
                 .JoinFieldNames = joinFields
-                .LeftRecordset = InputinputRs
+                .LeftRecordset = InputIncidenciasRs
                 .RightRecordset = InputElemPuntRs
             End With
             InputJoinElemPuntRs = ELEMPUNPipe.OutputRecordset
@@ -458,7 +458,7 @@ Public Class frmIncidencias
 
             'SE EXPORTA EL KML - version script----------------------------------------------------
 
-            Dim escl As String = ".kml"
+            Dim extensionKml As String = ".kml"
 
             ' Query the active document's CoordSystemMgr for a coordinate system to define the KML result file
             objCS = gobjGeoApp.Document.CoordSystemsMgr.CoordSystem
@@ -470,7 +470,7 @@ Public Class frmIncidencias
 
                 ' The extension is added only where the user did not type it: "zona" and
                 ' "zona.kml" are both written as "zona.kml".
-                .OutputDataTarget = If(SaveFileDialog1.FileName.EndsWith(escl, StringComparison.OrdinalIgnoreCase), SaveFileDialog1.FileName, SaveFileDialog1.FileName + escl)
+                .OutputDataTarget = If(SaveFileDialog1.FileName.EndsWith(extensionKml, StringComparison.OrdinalIgnoreCase), SaveFileDialog1.FileName, SaveFileDialog1.FileName + extensionKml)
             End With
 
             ' Only the export itself is guarded; a failure while building pipes or legends raises
@@ -498,13 +498,13 @@ Public Class frmIncidencias
             ' The INSERT runs on the spreadsheet connection and reaches the Access table through
             ' the IN clause, so no Access connection is opened. The sheet must be named Hoja1, and
             ' HDR=Yes reads its first row as column names.
-            Dim strSegundaConsulta As String = String.Format("INSERT INTO {0} IN '{1}' SELECT * FROM {2}", strTabla, strRutaAccess, strHojaExcel)
+            Dim strConsulta As String = String.Format("INSERT INTO {0} IN '{1}' SELECT * FROM {2}", strTabla, strRutaAccess, strHojaExcel)
 
             Try
                 ' Using closes the connection even when the insert throws.
                 Using objConexionExcel As OleDbConnection = New OleDbConnection(strCadenaConexion)
                     Dim objComandoIncidencias As OleDbCommand = objConexionExcel.CreateCommand()
-                    objComandoIncidencias.CommandText = strSegundaConsulta
+                    objComandoIncidencias.CommandText = strConsulta
                     objConexionExcel.Open()
                     ' A sheet with a header and 12 data rows reports 12.
                     Dim numIncidencias As Integer = objComandoIncidencias.ExecuteNonQuery()

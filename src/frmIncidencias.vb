@@ -28,7 +28,7 @@ Public Class frmIncidencias
     ''' Walks every window and keeps the view of the last MapWindow found. With none, GMMapView1
     ''' stays the view created with the field.
     ''' </summary>
-    Sub frmPrincipal_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Sub frmIncidencias_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         objwnds = gobjGeoApp.Windows
         For i = 1 To objwnds.Count
             If objwnds.Item(i).Type = "MapWindow" Then
@@ -229,7 +229,7 @@ Public Class frmIncidencias
 
     End Sub
 
-    Public Sub BtnGuardarCambios_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGuardarCambios.Click
+    Public Sub BtnGuardarCambios_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGuardarCambios.Click
         ' Validate commits the cell being edited, and EndCurrentEdit ends the row's edit (Mono's
         ' Validate does neither); without them the last edit is not sent by Update. Only
         ' INCIDENCIAS is saved, so this needs the open view loaded.

@@ -25,7 +25,7 @@ Partial Class frmIncidencias
         Me.BtnGuardarCambios = New System.Windows.Forms.Button()
         Me.BtnCerrarInc = New System.Windows.Forms.Button()
         Me.BtnXLS = New System.Windows.Forms.Button()
-        Me.BtnKLM = New System.Windows.Forms.Button()
+        Me.BtnKML = New System.Windows.Forms.Button()
         Me.DataGridView1 = New System.Windows.Forms.DataGridView()
         Me.TextBoxMotivo = New System.Windows.Forms.TextBox()
         Me.TextBoxFecha = New System.Windows.Forms.TextBox()
@@ -92,14 +92,14 @@ Partial Class frmIncidencias
         Me.BtnXLS.Text = "Cargar XLS"
         Me.BtnXLS.UseVisualStyleBackColor = True
         '
-        'BtnKLM
+        'BtnKML
         '
-        Me.BtnKLM.Location = New System.Drawing.Point(394, 25)
-        Me.BtnKLM.Name = "BtnKLM"
-        Me.BtnKLM.Size = New System.Drawing.Size(90, 23)
-        Me.BtnKLM.TabIndex = 31
-        Me.BtnKLM.Text = "Exportar KML"
-        Me.BtnKLM.UseVisualStyleBackColor = True
+        Me.BtnKML.Location = New System.Drawing.Point(394, 25)
+        Me.BtnKML.Name = "BtnKML"
+        Me.BtnKML.Size = New System.Drawing.Size(90, 23)
+        Me.BtnKML.TabIndex = 31
+        Me.BtnKML.Text = "Exportar KML"
+        Me.BtnKML.UseVisualStyleBackColor = True
         '
         'DataGridView1
         '
@@ -221,7 +221,7 @@ Partial Class frmIncidencias
         Me.Controls.Add(Me.TextBoxFecha)
         Me.Controls.Add(Me.TextBoxMotivo)
         Me.Controls.Add(Me.DataGridView1)
-        Me.Controls.Add(Me.BtnKLM)
+        Me.Controls.Add(Me.BtnKML)
         Me.Controls.Add(Me.BtnXLS)
         Me.Controls.Add(Me.BtnCerrarInc)
         Me.Controls.Add(Me.BtnGuardarCambios)
@@ -244,7 +244,7 @@ Partial Class frmIncidencias
     Friend WithEvents BtnGuardarCambios As System.Windows.Forms.Button
     Friend WithEvents BtnCerrarInc As System.Windows.Forms.Button
     Friend WithEvents BtnXLS As System.Windows.Forms.Button
-    Friend WithEvents BtnKLM As System.Windows.Forms.Button
+    Friend WithEvents BtnKML As System.Windows.Forms.Button
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
     Friend WithEvents TextBoxMotivo As System.Windows.Forms.TextBox
     Friend WithEvents TextBoxFecha As System.Windows.Forms.TextBox

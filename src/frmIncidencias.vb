@@ -280,7 +280,7 @@ Public Class frmIncidencias
         CargarGrid(True)
     End Sub
 
-    Private Sub BtnKLM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnKLM.Click
+    Private Sub BtnKML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnKML.Click
         Dim CONSTPipe As PDBPipe.EquijoinPipe = New PDBPipe.EquijoinPipeClass
         Dim EJEPipe As PDBPipe.EquijoinPipe = New PDBPipe.EquijoinPipeClass
         Dim ELEMPUNPipe As PDBPipe.EquijoinPipe = New PDBPipe.EquijoinPipeClass

@@ -216,7 +216,7 @@ Public Class Pruebas
         Abrir()
         ' In the test's folder, which outlives the test: the file dialogs open where they were last.
         Dim salida = Path.Combine(Aqui, Path.GetFileName(Unidad)), carpeta = salida & "zona"
-        Assert.Equal({"KML exportado correctamente"}, Dialogos(Sub() frm.BtnKLM.PerformClick(), carpeta))
+        Assert.Equal({"KML exportado correctamente"}, Dialogos(Sub() frm.BtnKML.PerformClick(), carpeta))
         Dim k As XNamespace = "http://www.opengis.net/kml/2.2"
         Dim capas = XDocument.Load(carpeta & ".kml").Descendants(k + "Folder").ToDictionary(Function(c) c.Element(k + "name").Value, Function(c) c.Elements(k + "Placemark").ToArray())
         Assert.Equal({"Incidencias en Areas", "Incidencias en lineas", "Incidencias en puntos"}, capas.Keys)
@@ -227,11 +227,11 @@ Public Class Pruebas
         Assert.Equal("21", punto.Descendants(k + "Data").Single(Function(d) d.Attribute("name").Value = "NINTERNO").Value)
         Assert.Equal("-3.7035,40.4165", punto.Element(k + "Point").Value)
 
-        Dialogos(Sub() frm.BtnKLM.PerformClick(), salida & "otra.kml")
+        Dialogos(Sub() frm.BtnKML.PerformClick(), salida & "otra.kml")
         Assert.True(File.Exists(salida & "otra.kml"))
         Assert.False(File.Exists(salida & "otra.kml.kml"))
         Directory.CreateDirectory(salida & "ocupada.kml")
-        Assert.StartsWith("Error, KML no exportado", Dialogos(Sub() frm.BtnKLM.PerformClick(), salida & "ocupada").Single())
+        Assert.StartsWith("Error, KML no exportado", Dialogos(Sub() frm.BtnKML.PerformClick(), salida & "ocupada").Single())
     End Sub
 
     <Fact>

@@ -32,13 +32,11 @@ Public Class Pruebas
         For Each fila In filas
             destino.Rows.Add(fila)
         Next
-        destino.DataSet.WriteXml(Base, XmlWriteMode.WriteSchema)
+        Almacen.Guardar(destino.DataSet, Base)
     End Sub
 
     Private Function Leer(tabla As String) As DataTable
-        Dim ds As New DataSet
-        ds.ReadXml(Base, XmlReadMode.ReadSchema)
-        Return ds.Tables(tabla)
+        Return Almacen.Leer(Base).Tables(tabla)
     End Function
 
     ' The add-in initialized by the host with these features selected, and its form shown.

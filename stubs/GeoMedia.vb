@@ -32,8 +32,9 @@ Namespace Intergraph.GeoMedia.GeoMedia
         End Function
     End Class
 
-    Public Class Windows
-        Friend ReadOnly Lista As New List(Of MapWindow)
+    ' The host's collections count their items from 1.
+    Public Class Coleccion(Of T)
+        Friend ReadOnly Lista As New List(Of T)
 
         Public ReadOnly Property Count As Integer
             Get
@@ -41,9 +42,13 @@ Namespace Intergraph.GeoMedia.GeoMedia
             End Get
         End Property
 
-        Public Function Item(indice As Integer) As MapWindow
+        Public Function Item(indice As Integer) As T
             Return Lista(indice - 1)
         End Function
+    End Class
+
+    Public Class Windows
+        Inherits Coleccion(Of MapWindow)
     End Class
 
     Public Class MapWindow
@@ -62,17 +67,7 @@ Namespace Intergraph.GeoMedia.MapviewLib
     End Class
 
     Public Class SelectedObjects
-        Private ReadOnly Lista As New List(Of SelectedObject)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Lista.Count
-            End Get
-        End Property
-
-        Public Function Item(indice As Integer) As SelectedObject
-            Return Lista(indice - 1)
-        End Function
+        Inherits GeoMedia.Coleccion(Of SelectedObject)
 
         Public Sub Clear()
             Lista.Clear()
